@@ -10,18 +10,16 @@ Namespace POSInventoryStockCardModule
                 ByVal dayFrom As Integer, ByVal monthFrom As Integer, ByVal yearFrom As Integer, ByVal dayTo As Integer, ByVal monthTo As Integer, ByVal yearTo As Integer,
                 ByVal materialID As Integer, ByVal actionForm As Integer, ByVal langID As Integer, ByVal sessionID As String, ByVal dt As DataTable, ByRef errorCode As String) As Boolean
             Dim sqlStatement As String
-            sqlStatement = "SELECT 1 AS LineType, NULL AS DocumentDate, 'Opening Balance' AS DocumentNumber, '' AS DocumentTypeName, 0 AS DocumentTypeGroupID, " &
-                " IFNULL((SELECT SUM(dd.Amount * t.MovementInStock) FROM DocDetail dd INNER JOIN Document d ON d.DocumentID = dd.DocumentID " &
+            sqlStatement = "WITH Movement AS (SELECT d.DocumentDate, d.DocumentNumber, t.DocumentTypeName, t.DocumentTypeGroupID, dd.Amount * t.MovementInStock AS Amount, dd.DocDetailID " &
+                "   FROM DocDetail dd INNER JOIN Document d ON d.DocumentID = dd.DocumentID " &
                 "   INNER JOIN DocumentType t ON t.DocumentTypeID = d.DocumentTypeID " &
-                "   WHERE dd.MaterialID = m.MaterialID AND FIND_IN_SET(d.InventoryID, @InvID) > 0 AND d.DocumentDate < @FromDate), 0) AS Display_MovementAmount, " &
+                "   WHERE dd.MaterialID = @MaterialID AND FIND_IN_SET(d.InventoryID, @InvID) > 0 AND d.DocumentDate <= @ToDate) " &
+                "SELECT 1 AS LineType, NULL AS DocumentDate, 'Opening Balance' AS DocumentNumber, '' AS DocumentTypeName, 0 AS DocumentTypeGroupID, " &
+                " IFNULL((SELECT SUM(Amount) FROM Movement WHERE DocumentDate < @FromDate), 0) AS Display_MovementAmount, " &
                 " m.UnitName AS Display_UnitName, 0 AS DocDetailID FROM Materials m WHERE m.MaterialID = @MaterialID " &
                 "UNION ALL " &
-                "SELECT 2, d.DocumentDate, d.DocumentNumber, t.DocumentTypeName, t.DocumentTypeGroupID, dd.Amount * t.MovementInStock, m.UnitName, dd.DocDetailID " &
-                " FROM DocDetail dd INNER JOIN Document d ON d.DocumentID = dd.DocumentID " &
-                "   INNER JOIN DocumentType t ON t.DocumentTypeID = d.DocumentTypeID " &
-                "   INNER JOIN Materials m ON m.MaterialID = dd.MaterialID " &
-                " WHERE dd.MaterialID = @MaterialID AND FIND_IN_SET(d.InventoryID, @InvID) > 0 " &
-                "   AND d.DocumentDate >= @FromDate AND d.DocumentDate <= @ToDate " &
+                "SELECT 2, mv.DocumentDate, mv.DocumentNumber, mv.DocumentTypeName, mv.DocumentTypeGroupID, mv.Amount, m.UnitName, mv.DocDetailID " &
+                " FROM Movement mv INNER JOIN Materials m ON m.MaterialID = @MaterialID WHERE mv.DocumentDate >= @FromDate " &
                 "ORDER BY LineType, DocumentDate, DocDetailID"
             Try
                 Dim cmd As New MySqlCommand(sqlStatement, objCnn)
