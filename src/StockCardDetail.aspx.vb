@@ -168,7 +168,7 @@ Partial Class Inventory_StockCardDetail
         str = ""
         Dim z As Integer
         Dim builder As New StringBuilder
-        builder.Append("<table class=""adminlist"" cellspacing""1"">")
+        builder.Append("<table class=""adminlist"" cellspacing=""1"">")
         builder.Append("<thead>")
         builder.Append("<tr style=""height:30px;"">")
         builder.Append("<th style=""width:5%;"">#</th>")
@@ -178,7 +178,7 @@ Partial Class Inventory_StockCardDetail
         builder.Append("<th nowrap=""nowrap"" style=""width:15%;"">" & lh4.Text & "</th>")
         builder.Append("<th nowrap=""nowrap"" style=""width:15%;"">" & lh5.Text & "</th>")
         builder.Append("</tr>")
-        builder.Append("<thead>")
+        builder.Append("</thead>")
 
         builder.Append("<tbody>")
 
@@ -304,7 +304,7 @@ Partial Class Inventory_StockCardDetail
                             dr("DocumentNumber") = foundRows(z)("DocumentNumber") & "(" & foundRows(z)("DocumentTypeName") & ")"
                             dr("MovementAmount") = foundRows(z)("Display_MovementAmount")
                             dr("CurrentAmount") = valueOld + foundRows(z)("Display_MovementAmount")
-                            dr("UnitName") = dt.Rows(z)("Display_UnitName")
+                            dr("UnitName") = foundRows(z)("Display_UnitName")
                             valueOld = valueOld + foundRows(z)("Display_MovementAmount")
                             balance = balance + foundRows(z)("Display_MovementAmount")
                         End If

@@ -14,6 +14,7 @@ Public Class StockCardTests
             "&fromDay=1&fromMonth=3&fromYear=2026&toDay=31&toMonth=3&toYear=2026")
 
         Assert.Contains("<span id=""lb0"">M&amp;1 : Salt &amp; Pepper</span>", html)
+        Assert.Contains("</tr></thead><tbody>", html)
         Assert.Equal({"1||Opening Balance|100.00|100.00|kg",
                       "2|01/03/2026|" & prefix & "R1(Receive)|20.00|120.00|kg",
                       "3||" & prefix & "I1(Issue)|-30.00|90.00|kg"}, Lines(html))
