@@ -47,7 +47,7 @@ Partial Class Inventory_StockCardDetail
     Private staffRoleID As Integer = 2
     Private documentID As Integer = 0
     Private documentShopID As Integer = 0
-    Private requestFormID As String = CStr(0)
+    Private requestFormID As String = "0"
     Private documentTypeID As Integer = 0
     Private RequestDocumentTypeID As Integer = 0
     Private TranferDocumentTypeID As Integer = 3
@@ -184,20 +184,20 @@ Partial Class Inventory_StockCardDetail
 
         If dt.Rows.Count > 0 Then
             count = dt.Rows.Count
-            maxPages = CInt(Convert.ToDouble(String.Format("{0:N}", Math.Ceiling(count / itemPerpage))))
+            maxPages = CInt(Math.Ceiling(count / itemPerpage))
 
             '2. setup startRow and endRow
             If currentPage > maxPages Then
                 currentPage = maxPages
-                startRow = (maxPages - 1) * Convert.ToInt32(itemPerpage)
+                startRow = (maxPages - 1) * itemPerpage
             Else
-                startRow = (currentPage - 1) * Convert.ToInt32(itemPerpage)
+                startRow = (currentPage - 1) * itemPerpage
             End If
 
             If currentPage = maxPages Then
-                endRow = Convert.ToInt32(count) - 1
+                endRow = count - 1
             Else
-                endRow = startRow + (Convert.ToInt32(itemPerpage) - 1)
+                endRow = startRow + (itemPerpage - 1)
             End If
 
             '   Set you background for your row table here (normally, we use 2 background colors in order to create even & odd effect )
