@@ -97,14 +97,11 @@ Partial Class Inventory_StockCardDetail
     Public Sub SetLanguage()
         Try
 
-            Dim errMsg As String
-            Dim numRes As Integer = 0
             Dim xmlFileName As String
             Dim xmlPath As String
             Dim langPath As String
 
 
-            Dim LangData As String
             xmlFileName = "Language02.xml"
             xmlPath = Request.PhysicalApplicationPath
             langPath = xmlPath & "\Resources\"
@@ -152,7 +149,6 @@ Partial Class Inventory_StockCardDetail
         End If
         Dim viewDocumenttypeGroupID As String = ""
         Dim itemPerpage As Integer = 5000
-        Dim str As String
         Dim i As Integer
         Dim count As Integer = 0
         Dim maxPages As Integer = 0
@@ -165,7 +161,6 @@ Partial Class Inventory_StockCardDetail
         End If
         lb0.Text = Server.HtmlEncode(Request.QueryString("MaterialCode") + " : " + Request.QueryString("MaterialName"))
         dt = ShowStockcardDetail(selInvID, viewDocumenttypeGroupID, materialID, fromDate.Day, fromDate.Month, fromDate.Year, toDate.Day, toDate.Month, toDate.Year)
-        str = ""
         Dim z As Integer
         Dim builder As New StringBuilder
         builder.Append("<table class=""adminlist"" cellspacing=""1"">")
@@ -186,7 +181,7 @@ Partial Class Inventory_StockCardDetail
             count = dt.Rows.Count
             maxPages = CInt(Math.Ceiling(count / itemPerpage))
 
-            '2. setup startRow and endRow
+            'setup startRow and endRow
             If currentPage > maxPages Then
                 currentPage = maxPages
                 startRow = (maxPages - 1) * itemPerpage
