@@ -9,12 +9,12 @@ Namespace ClsWebInventory
         '   ====================================================================
         '   Every document type group, in ID order
         '   ====================================================================
-        Public Shared Function GetDocumentTypeGroup(ByVal objDB As CDBUtil, ByVal objCnn As MySqlConnection, ByVal dtTypeGroup As List(Of DocumentTypeGroup_Data), ByRef errorDesc As String) As Boolean
+        Public Shared Function GetDocumentTypeGroup(ByVal objDB As CDBUtil, ByVal objCnn As MySqlConnection, ByVal listTypeGroup As List(Of DocumentTypeGroup_Data), ByRef errorDesc As String) As Boolean
             Try
                 Dim cmd As New MySqlCommand("SELECT DocumentTypeGroupID, DocumentTypeGroupName FROM DocumentTypeGroup ORDER BY DocumentTypeGroupID", objCnn)
                 Using reader As MySqlDataReader = cmd.ExecuteReader()
                     While reader.Read()
-                        dtTypeGroup.Add(New DocumentTypeGroup_Data With {.DocumentTypeGroupID = reader.GetInt32(0), .DocumentTypeGroupName = reader.GetString(1)})
+                        listTypeGroup.Add(New DocumentTypeGroup_Data With {.DocumentTypeGroupID = reader.GetInt32(0), .DocumentTypeGroupName = reader.GetString(1)})
                     End While
                 End Using
                 Return True

@@ -344,16 +344,16 @@ Partial Class Inventory_StockCardDetail
     End Function
 
     Public Sub ShowDocumentGroupType()
-        Dim dtTypeGroup As New List(Of ClsWebInventory.DocumentTypeGroup_Data)
+        Dim listTypeGroup As New List(Of ClsWebInventory.DocumentTypeGroup_Data)
         ddlDocumentType.Items.Clear()
         Dim errorDesc As String = ""
-        If ClsWebInventory.Documents.GetDocumentTypeGroup(objDB, objCnn, dtTypeGroup, errorDesc) = True Then
+        If ClsWebInventory.Documents.GetDocumentTypeGroup(objDB, objCnn, listTypeGroup, errorDesc) = True Then
             Dim i As Integer
             Dim item As ListItem
-            For i = 0 To dtTypeGroup.Count - 1
+            For i = 0 To listTypeGroup.Count - 1
                 item = New ListItem
-                item.Text = dtTypeGroup.Item(i).DocumentTypeGroupName
-                item.Value = dtTypeGroup.Item(i).DocumentTypeGroupID
+                item.Text = listTypeGroup.Item(i).DocumentTypeGroupName
+                item.Value = listTypeGroup.Item(i).DocumentTypeGroupID
                 ddlDocumentType.Items.Add(item)
             Next i
         End If
